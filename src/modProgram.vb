@@ -41,10 +41,14 @@ Module modProgram
         Dim ret As Boolean = False
         Try
             ' The default True is passed as text. An INI value that cannot convert to
-            ' gbWebService's type throws, is logged, and leaves gsWebServicePath unread and ret
-            ' False.
+            ' gbWebService's type throws, is logged, and leaves the settings after it unread and
+            ' ret False.
             gbWebService = ReadIni("Settings", "gbWebService", True)
             gsWebServicePath = ReadIni("Settings", "gsWebServicePath", "http://sugarcrm.vendor.example/dailysales/rest/")
+            gsMySQLDatabasePath = ReadIni("Settings", "gsMySQLDatabasePath", "sales-db.example")
+            gsMySQLDatabaseName = ReadIni("Settings", "gsMySQLDatabaseName", "dailysales")
+            gsMySQLDatabaseUser = ReadIni("Settings", "gsMySQLDatabaseUser", "root")
+            gsMySQLDatabasePassword = ReadIni("Settings", "gsMySQLDatabasePassword", "YOUR_DB_PASSWORD")
             ret = True
         Catch ex As Exception
             Call WriteToLog(msMousuleName, "LoadProgramSettings", ex.Message, Erl())

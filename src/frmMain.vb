@@ -1,0 +1,107 @@
+Imports MySql.Data.MySqlClient
+
+Public Class frmMain
+    Private msModuleName As String = "frmMain"
+
+    ''' <summary>
+    ''' The one connection that the modules get as oSQL. In web-service mode it stays closed.
+    ''' </summary>
+    Private oSQL As New MySqlConnection
+
+    Private Sub frmMain_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+        Dim MyVersion As New Version_Struc
+
+        If LoadProgramSettings() Then
+            lblStatus.Text = "Settings loaded"
+        Else
+            lblStatus.Text = "Settings not loaded, see Log.txt"
+        End If
+        chkWebService.Checked = gbWebService
+        txtWebServicePath.Text = gsWebServicePath
+
+        If gbWebService Then
+            If RESTCheck() Then
+                lblStatus.Text = "Web service reached"
+            Else
+                lblStatus.Text = "Web service not reached, see Log.txt"
+            End If
+        Else
+            If ConnectToMySQL(oSQL) Then
+                lblStatus.Text = "Connected to " & gsMySQLDatabasePath
+            Else
+                lblStatus.Text = "Not connected to " & gsMySQLDatabasePath
+            End If
+        End If
+
+        If CheckNewVersion(oSQL, MyVersion) Then
+            DownloadAndRunUpdate(oSQL, MyVersion, lblStatus)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Under Mono an open MySqlConnection keeps the process from ending, so it is closed here.
+    ''' </summary>
+    Private Sub frmMain_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        oSQL.Close()
+    End Sub
+
+    Private Sub btnSend_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSend.Click
+        Dim MyModule As New DailySales_Struc
+
+        MyModule.RestoNumber = txtRestoNumber.Text
+        MyModule.RestoName = txtRestoName.Text
+        MyModule.PosVersion = txtPosVersion.Text
+        MyModule.MyDate = Format(dtpMyDate.Value, "yyyy-MM-dd")
+        MyModule.RestoClosed = chkRestoClosed.Checked
+        MyModule.EarlyClose = chkEarlyClose.Checked
+        MyModule.DateAdvanced = chkDateAdvanced.Checked
+        MyModule.Open = MakeZeroIfNull(txtOpen.Text)
+        MyModule.Close = MakeZeroIfNull(txtClose.Text)
+        MyModule.Deposit = MakeZeroIfNull(txtDeposit.Text)
+        MyModule.HourlySales = MakeZeroIfNull(txtHourlySales.Text)
+        MyModule.ProductMix = MakeZeroIfNull(txtProductMix.Text)
+        MyModule.Labour = MakeZeroIfNull(txtLabour.Text)
+        MyModule.RunningVersion = ThisVersion.a_Major & "." & ThisVersion.b_Minor & "." & ThisVersion.c_Build & "." & ThisVersion.d_Revision
+        ' No file of the program finds the latest update folder, so both are sent empty.
+        MyModule.LatestUpdateFolder = ""
+        MyModule.LatestUpdateFolderTime = ""
+
+        MyModule.tblResto_ID = RestoID(oSQL, MyModule)
+        If Not RestoNumberToSQL(oSQL, MyModule) Then
+            lblStatus.Text = "Restaurant not sent, see Log.txt"
+        ElseIf Not DailySalesToSQL(oSQL, MyModule) Then
+            lblStatus.Text = "Daily sales not sent, see Log.txt"
+        ElseIf Not CheckMyDailySalesFiles(oSQL, MyModule) Then
+            lblStatus.Text = "Daily files not sent, see Log.txt"
+        Else
+            lblStatus.Text = "Daily report sent"
+        End If
+    End Sub
+
+    Private Sub btnSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSave.Click
+        gbWebService = chkWebService.Checked
+        gsWebServicePath = txtWebServicePath.Text
+        If SaveProgramSettings() Then
+            lblStatus.Text = "Settings saved"
+        Else
+            lblStatus.Text = "Settings not saved, see Log.txt"
+        End If
+    End Sub
+
+    Private Sub btnTask_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnTask.Click
+        If CreateScheduledTask(txtUser.Text, txtPassword.Text) Then
+            lblStatus.Text = "Scheduled task created"
+        Else
+            lblStatus.Text = "Scheduled task not created, see Log.txt"
+        End If
+    End Sub
+
+    Private Sub btnShortcut_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnShortcut.Click
+        If CreateDesktopShortcut() Then
+            lblStatus.Text = "Desktop shortcut created"
+        Else
+            lblStatus.Text = "Desktop shortcut not created, see Log.txt"
+        End If
+    End Sub
+
+End Class
