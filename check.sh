@@ -1,6 +1,9 @@
 #!/bin/sh
-# Builds the program and its tests and runs the tests under Mono.
+# Builds the program and its tests, brings up the services that they use (services.sh) and runs
+# the tests under Mono on a virtual display.
 set -e
 cd "$(dirname "$0")"
+dotnet build tests
+./services.sh tests/bin/Debug/net48
 export MONO_IOMAP=all
-dotnet test tests
+xvfb-run -a dotnet test tests --no-build

@@ -57,6 +57,7 @@ Module modLorrevexArchive
                 MyModule.tblFiles_ID = modDatabases.FilesID(oSQL, MyModule)
                 boTest = modDatabases.DailyFileToSQL(oSQL, MyModule, MyFiles)
                 If boTest Then
+                    ret = True
                 Else
                 End If
             Else

@@ -1,0 +1,47 @@
+''' <summary>
+''' Reading the database through the web service stand-in, and the version check, against the
+''' services that services.sh brings up.
+''' </summary>
+Public Class ServiceTests
+
+    Public Sub New()
+        LoadProgramSettings()
+        EmptyTables()
+    End Sub
+
+    <Fact>
+    Public Sub RESTRead_GivesTheColumnsAndEveryRowOrNone()
+        Dim dt As DataTable = RESTRead("SELECT 1 AS Number, 'first' AS Name UNION ALL SELECT 2, 'second'")
+        Assert.Equal("Name", dt.Columns(1).ColumnName)
+        Assert.Equal(2, dt.Rows.Count)
+        Assert.Equal("second", dt.Rows(1)("Name"))
+
+        dt = RESTRead("SELECT ID FROM tblVersion")
+        Assert.Equal("ID", dt.Columns(0).ColumnName)
+        Assert.Equal(0, dt.Rows.Count)
+    End Sub
+
+    ''' <summary>
+    ''' The program runs as version 1.0.0.0.
+    ''' </summary>
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub CheckNewVersion_FindsOnlyANewerVersion(ByVal bWebService As Boolean)
+        gbWebService = bWebService
+        Dim oSQL As New MySql.Data.MySqlClient.MySqlConnection
+        Using oSQL
+            If Not bWebService Then Assert.True(ConnectToMySQL(oSQL))
+            ' Major, minor, build and revision of the database's version, then 1 when it is newer.
+            For Each iVersion() As Integer In {New Integer() {1, 0, 0, 1, 1}, New Integer() {1, 1, 0, 0, 1}, New Integer() {1, 0, 0, 0, 0}, New Integer() {0, 9, 9, 9, 0}}
+                Query("TRUNCATE tblVersion; INSERT INTO tblVersion (LatestMajor, LatestMinor, LatestBuild, LatestRevision, LatestExeLocation) " &
+                      "VALUES (@p0, @p1, @p2, @p3, @p4)", iVersion(0), iVersion(1), iVersion(2), iVersion(3), "http://127.0.0.1/update.exe")
+                Dim MyVersion As New Version_Struc
+
+                Assert.Equal(iVersion(4) = 1, CheckNewVersion(oSQL, MyVersion))
+                Assert.Equal("http://127.0.0.1/update.exe", MyVersion.LatestExeLocation)
+            Next
+        End Using
+    End Sub
+
+End Class
