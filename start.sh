@@ -5,7 +5,7 @@ set -e
 cd "$(dirname "$0")"
 dotnet build src
 ./services.sh src/bin/Debug/net48
+export MONO_IOMAP=all PATH="$PWD/stubs/schtasks:$PATH" SCHTASKS_FOLDER="${SCHTASKS_FOLDER:-$PWD/src/bin/tasks}"
 cd src/bin/Debug/net48
-export MONO_IOMAP=all
 if [ -n "$DISPLAY" ]; then exec mono DailySalesReport.exe "$@"; fi
 exec xvfb-run -a mono DailySalesReport.exe "$@"

@@ -243,10 +243,6 @@ Module modREST
         RESTGetToDataTable = New DataTable
 
         Try
-
-
-            sURL = "http://sugarcrm.zaldatia.example/rest/info.php?uid=1"
-
             Dim CS_URL As String = sURL
             Using MyWebClient As New System.Net.WebClient
                 Dim MyReply As String = MyWebClient.DownloadString(CS_URL)

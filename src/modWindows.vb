@@ -47,6 +47,7 @@ Module modWindows
             sCommand = BuildTaskCommand(UserName, UserPassword)
             ' Waits for schtasks to exit before returning, and its exit code is not checked.
             Shell(sCommand, AppWinStyle.NormalFocus, True)
+            CreateScheduledTask = True
         Catch ex As Exception
             WriteToLog(msModuleName, "CreateScheduledTask", ex.Message, Erl())
         End Try

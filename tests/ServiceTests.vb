@@ -44,4 +44,24 @@ Public Class ServiceTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub RESTGetToDataTable_ReadsTheJsonArrayAtTheCallersAddress()
+        Using listener As New Net.HttpListener
+            listener.Prefixes.Add("http://127.0.0.1:8766/")
+            listener.Start()
+            listener.BeginGetContext(Sub(ar)
+                                         Dim context As Net.HttpListenerContext = listener.EndGetContext(ar)
+                                         Dim body() As Byte = Text.Encoding.UTF8.GetBytes("[{""ID"":""7"",""Name"":""Harbour""},{""ID"":""8"",""Name"":""Quay""}]")
+                                         context.Response.OutputStream.Write(body, 0, body.Length)
+                                         context.Response.Close()
+                                     End Sub, Nothing)
+
+            Dim dt As DataTable = RESTGetToDataTable("http://127.0.0.1:8766/resto")
+
+            Assert.Equal(2, dt.Rows.Count)
+            Assert.Equal("8", dt.Rows(1)("ID"))
+            Assert.Equal("Quay", dt.Rows(1)("Name"))
+        End Using
+    End Sub
+
 End Class
