@@ -1,8 +1,6 @@
 Imports MySql.Data.MySqlClient
 
 Public Class frmMain
-    Private msModuleName As String = "frmMain"
-
     ''' <summary>
     ''' The one connection that the modules get as oSQL. In web-service mode it stays closed.
     ''' </summary>
