@@ -9,26 +9,14 @@ Public Class frmMain
     Private Sub frmMain_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         Dim MyVersion As New Version_Struc
 
-        If LoadProgramSettings() Then
-            lblStatus.Text = "Settings loaded"
-        Else
-            lblStatus.Text = "Settings not loaded, see Log.txt"
-        End If
+        lblStatus.Text = If(LoadProgramSettings(), "Settings loaded", "Settings not loaded, see Log.txt")
         chkWebService.Checked = gbWebService
         txtWebServicePath.Text = gsWebServicePath
 
         If gbWebService Then
-            If RESTCheck() Then
-                lblStatus.Text = "Web service reached"
-            Else
-                lblStatus.Text = "Web service not reached, see Log.txt"
-            End If
+            lblStatus.Text = If(RESTCheck(), "Web service reached", "Web service not reached, see Log.txt")
         Else
-            If ConnectToMySQL(oSQL) Then
-                lblStatus.Text = "Connected to " & gsMySQLDatabasePath
-            Else
-                lblStatus.Text = "Not connected to " & gsMySQLDatabasePath
-            End If
+            lblStatus.Text = If(ConnectToMySQL(oSQL), "Connected to ", "Not connected to ") & gsMySQLDatabasePath
         End If
 
         If CheckNewVersion(oSQL, MyVersion) Then
@@ -79,27 +67,15 @@ Public Class frmMain
     Private Sub btnSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSave.Click
         gbWebService = chkWebService.Checked
         gsWebServicePath = txtWebServicePath.Text
-        If SaveProgramSettings() Then
-            lblStatus.Text = "Settings saved"
-        Else
-            lblStatus.Text = "Settings not saved, see Log.txt"
-        End If
+        lblStatus.Text = If(SaveProgramSettings(), "Settings saved", "Settings not saved, see Log.txt")
     End Sub
 
     Private Sub btnTask_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnTask.Click
-        If CreateScheduledTask(txtUser.Text, txtPassword.Text) Then
-            lblStatus.Text = "Scheduled task created"
-        Else
-            lblStatus.Text = "Scheduled task not created, see Log.txt"
-        End If
+        lblStatus.Text = If(CreateScheduledTask(txtUser.Text, txtPassword.Text), "Scheduled task created", "Scheduled task not created, see Log.txt")
     End Sub
 
     Private Sub btnShortcut_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnShortcut.Click
-        If CreateDesktopShortcut() Then
-            lblStatus.Text = "Desktop shortcut created"
-        Else
-            lblStatus.Text = "Desktop shortcut not created, see Log.txt"
-        End If
+        lblStatus.Text = If(CreateDesktopShortcut(), "Desktop shortcut created", "Desktop shortcut not created, see Log.txt")
     End Sub
 
 End Class
