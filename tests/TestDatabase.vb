@@ -31,7 +31,6 @@ Friend Module TestDatabase
     ''' Saves the mode to settings.ini and shows the main window, whose Load reads it back.
     ''' </summary>
     Friend Function ShowMainForm(ByVal bWebService As Boolean) As frmMain
-        LoadProgramSettings()
         gbWebService = bWebService
         Assert.True(SaveProgramSettings())
         Dim form As New frmMain
