@@ -82,7 +82,7 @@ Module modLorrevexArchive
             If MyModule.DateAdvanced Then
                 iDay = iDay + 1
             End If
-            Dim myDate As Date = DateAdd(DateInterval.Day, iDay, CDate(MyModule.MyDate).Date)
+            Dim myDate As Date = DateAdd(DateInterval.Day, iDay, Now.Date)
             Dim sFileNameDate As String = Format(myDate, "yyMMdd")
 
             ' Names are yyMMdd of the resolved date followed by the type's extension.
@@ -97,7 +97,7 @@ Module modLorrevexArchive
                 End If
             End If
             ' The date is recomputed from iDay, so only the labour name picks up the extra day.
-            myDate = DateAdd(DateInterval.Day, iDay, CDate(MyModule.MyDate).Date)
+            myDate = DateAdd(DateInterval.Day, iDay, Now.Date)
             sFileNameDate = Format(myDate, "yyMMdd")
             MyFiles.LabourFile.FileName = sFileNameDate & LabourExtention
             Dim boTest As Boolean = GetMyDailyFiles(MyFiles, MyModule)

@@ -6,7 +6,7 @@ Public Class ReportTests
     Implements IDisposable
 
     Private Const msArchive As String = "C:\LORREVEX\RECEIVE\archive\234\"
-    Private ReadOnly msFilesDate As String = Format(Today, "yyMMdd")
+    Private ReadOnly msFilesDate As String = Format(Today.AddDays(1), "yyMMdd")
     Private mForm As frmMain
 
     Public Sub New()
@@ -90,9 +90,9 @@ Public Class ReportTests
     ''' The business date is days back from today; the files' dates are days from today.
     ''' </summary>
     <Theory>
-    <InlineData(-1, False, False, 0, 1)>
-    <InlineData(-3, True, False, -5, -5)>
-    <InlineData(-4, False, True, -5, -4)>
+    <InlineData(-1, False, False, 1, 2)>
+    <InlineData(-3, True, False, -2, -2)>
+    <InlineData(-4, False, True, -1, 0)>
     Public Sub DailyFileNames_FollowEarlyCloseDateAdvancedAndPosVersion(ByVal iDaysBack As Integer, ByVal bEarlyClose As Boolean,
                                                                         ByVal bDateAdvanced As Boolean, ByVal iFilesDays As Integer, ByVal iLabourDays As Integer)
         Dim MyModule As New DailySales_Struc
