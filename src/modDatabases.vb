@@ -32,9 +32,10 @@ Module modDatabases
                 ";Database=" + gsMySQLDatabaseName +
                 ";Convert Zero Datetime=True;"
 
-            ' The CA file is looked for next to the executable. SSL Mode=Required makes Open fail
-            ' when the server does not offer TLS, and this function then returns False.
-            sGetMySQLConn = sGetMySQLConn & "CertificateFile=" + DoubleBackSlashMyPath(My.Application.Info.DirectoryPath & "\ca-cert.pem") + ";SSL Mode=Required;"
+            ' The CA file is looked for next to the executable. SSL Mode=VerifyCA makes Open fail
+            ' when the server does not offer TLS or its certificate is not signed by that CA, and
+            ' this function then returns False.
+            sGetMySQLConn = sGetMySQLConn & "SslCa=" + DoubleBackSlashMyPath(My.Application.Info.DirectoryPath & "\ca-cert.pem") + ";SSL Mode=VerifyCA;"
 
             If db Is Nothing Then
                 db = New MySqlConnection

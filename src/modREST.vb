@@ -181,7 +181,7 @@ Module modREST
                     MyResult = "HEAD"
 
                 Case Method_enum.OPTION_e
-                    MyResult = "OPTION"
+                    MyResult = "OPTIONS"
 
                 Case Method_enum.PATCH_e
                     MyResult = "PATCH"
@@ -212,23 +212,25 @@ Module modREST
             request.ContentType = MyContentType
             request.Method = MethodName(MyMethod)
 
-            request.ContentLength = jsonDataBytes.Length
+            ' add the post data to the web request; GET and HEAD carry no body
+            If MyMethod <> Method_enum.GET_en AndAlso MyMethod <> Method_enum.HEAD_e Then
+                request.ContentLength = jsonDataBytes.Length
+                Using requestStream As System.IO.Stream = request.GetRequestStream()
+                    requestStream.Write(jsonDataBytes, 0, jsonDataBytes.Length)
+                End Using
+            End If
 
-            ' add the post data to the web request
-            Dim requestStream As System.IO.Stream = request.GetRequestStream()
-            requestStream.Write(jsonDataBytes, 0, jsonDataBytes.Length)
-            requestStream.Close()
+            Using response As System.Net.WebResponse = request.GetResponse()
 
-            Dim response As System.Net.WebResponse = request.GetResponse()
+                Dim responseStream As System.IO.Stream = response.GetResponseStream()
 
-            Dim responseStream As System.IO.Stream = response.GetResponseStream()
+                httpResponseStream = New System.IO.StreamReader(responseStream)
 
-            httpResponseStream = New System.IO.StreamReader(responseStream)
-
-            Dim MyNewsession As String = httpResponseStream.ReadToEnd
-            httpResponseStream.Close()
-            responseStream.Close()
-            MyResult = MyNewsession
+                Dim MyNewsession As String = httpResponseStream.ReadToEnd
+                httpResponseStream.Close()
+                responseStream.Close()
+                MyResult = MyNewsession
+            End Using
 
         Catch ex As Exception
             WriteToLog("modREST", "SendRequest", ex.Message, 0)

@@ -44,24 +44,61 @@ Public Class ServiceTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Answers one request on 127.0.0.1:8766 with sBody, and keeps the request's method.
+    ''' </summary>
+    Private Function Serve(ByVal sBody As String) As Net.HttpListener
+        Dim listener As New Net.HttpListener
+        listener.Prefixes.Add("http://127.0.0.1:8766/")
+        listener.Start()
+        listener.BeginGetContext(Sub(ar)
+                                     Dim context As Net.HttpListenerContext = listener.EndGetContext(ar)
+                                     msMethod = context.Request.HttpMethod
+                                     Dim body() As Byte = Text.Encoding.UTF8.GetBytes(sBody)
+                                     context.Response.OutputStream.Write(body, 0, body.Length)
+                                     context.Response.Close()
+                                 End Sub, Nothing)
+        Return listener
+    End Function
+    Private msMethod As String
+
     <Fact>
     Public Sub RESTGetToDataTable_ReadsTheJsonArrayAtTheCallersAddress()
-        Using listener As New Net.HttpListener
-            listener.Prefixes.Add("http://127.0.0.1:8766/")
-            listener.Start()
-            listener.BeginGetContext(Sub(ar)
-                                         Dim context As Net.HttpListenerContext = listener.EndGetContext(ar)
-                                         Dim body() As Byte = Text.Encoding.UTF8.GetBytes("[{""ID"":""7"",""Name"":""Harbour""},{""ID"":""8"",""Name"":""Quay""}]")
-                                         context.Response.OutputStream.Write(body, 0, body.Length)
-                                         context.Response.Close()
-                                     End Sub, Nothing)
-
+        Using Serve("[{""ID"":""7"",""Name"":""Harbour""},{""ID"":""8"",""Name"":""Quay""}]")
             Dim dt As DataTable = RESTGetToDataTable("http://127.0.0.1:8766/resto")
 
             Assert.Equal(2, dt.Rows.Count)
             Assert.Equal("8", dt.Rows(1)("ID"))
             Assert.Equal("Quay", dt.Rows(1)("Name"))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub RESTRequest_GetSendsNoBodyAndGivesTheReply()
+        Using Serve("{""ID"":""7""}")
+            Assert.Equal("{""ID"":""7""}", RESTRequest(New Uri("http://127.0.0.1:8766/resto"), Text.Encoding.UTF8.GetBytes("{}"), Method_enum.GET_en))
+            Assert.Equal("GET", msMethod)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' ca-cert.pem beside the tests is swapped for another self-signed certificate, which did not
+    ''' sign the server's.
+    ''' </summary>
+    <Fact>
+    Public Sub ConnectToMySQL_RefusesAServerThatTheCaFileDidNotSign()
+        Dim sCaFile As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ca-cert.pem")
+        Dim bCa() As Byte = File.ReadAllBytes(sCaFile)
+        Dim db As MySql.Data.MySqlClient.MySqlConnection = Nothing
+        Try
+            Process.Start("openssl", "req -x509 -newkey rsa:2048 -nodes -subj /CN=127.0.0.1 -keyout /dev/null -out " & sCaFile).WaitForExit()
+            MySql.Data.MySqlClient.MySqlConnection.ClearAllPools()
+
+            Assert.False(ConnectToMySQL(db))
+        Finally
+            db?.Close()
+            File.WriteAllBytes(sCaFile, bCa)
+        End Try
     End Sub
 
 End Class
