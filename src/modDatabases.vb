@@ -540,7 +540,7 @@ FoundExit:
                 bFuncAns = True
             End If
         Catch ex As Exception
-            WriteToLog(ModuleNameForErrorReporting, "WebDamascoilyFilesToSQL", ex.Message, Erl())
+            WriteToLog(ModuleNameForErrorReporting, "WebDailyFilesToSQL", ex.Message, Erl())
         End Try
         Return bFuncAns
     End Function
