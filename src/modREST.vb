@@ -226,10 +226,9 @@ Module modREST
 
                 httpResponseStream = New System.IO.StreamReader(responseStream)
 
-                Dim MyNewsession As String = httpResponseStream.ReadToEnd
+                MyResult = httpResponseStream.ReadToEnd
                 httpResponseStream.Close()
                 responseStream.Close()
-                MyResult = MyNewsession
             End Using
 
         Catch ex As Exception
@@ -245,9 +244,8 @@ Module modREST
         RESTGetToDataTable = New DataTable
 
         Try
-            Dim CS_URL As String = sURL
             Using MyWebClient As New System.Net.WebClient
-                Dim MyReply As String = MyWebClient.DownloadString(CS_URL)
+                Dim MyReply As String = MyWebClient.DownloadString(sURL)
                 RESTGetToDataTable = ConvertJSONToDataTable(MyReply)
             End Using
         Catch ex As Exception
